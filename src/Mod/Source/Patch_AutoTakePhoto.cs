@@ -1245,4 +1245,18 @@ public static class Patch_AutoTakePhoto
                 pawn);
         }
     }
+
+    /// <summary>
+    /// Joins the game's screenshot key to the naming dialog: after the key's shot, tells
+    /// PhotoScreenshotCoordinator whether Steam took it and on which frame.
+    /// </summary>
+    [HarmonyLib.HarmonyPatch(typeof(ScreenshotTaker), "TakeShot")]
+    public static class Patch_ScreenshotTaker_TakeShot
+    {
+        [HarmonyLib.HarmonyPostfix]
+        public static void Postfix(int ___lastShotFrame)
+        {
+            PhotoScreenshotCoordinator.NotifyAfterTakeShot(Steamworks.SteamManager.Initialized, ___lastShotFrame);
+        }
+    }
 }

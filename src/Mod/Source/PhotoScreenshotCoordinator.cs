@@ -2,7 +2,8 @@
  * Decides when the naming dialog opens after a screenshot. NotifyAfterTakeShot records whether
  * Steam took the shot. Steam shots wait for Steam's ScreenshotReady callback, while other shots
  * open the dialog one frame after the reported frame through Update, which GameComponent_Photo
- * calls every frame. SuppressNextMetaDialog makes the next opening attempt do nothing.
+ * calls every frame. SuppressNextMetaDialog makes the next opening attempt do nothing, until a
+ * key shot is announced (automatic photos never announce theirs, so the flag must not eat it).
  */
 using Steamworks;
 using UnityEngine;
@@ -24,6 +25,7 @@ public static class PhotoScreenshotCoordinator
 
     public static void NotifyAfterTakeShot(bool usedSteamShot, int lastShotFrameAfter)
     {
+        suppressNextDialog = false;
         if (usedSteamShot)
         {
             waitingSteamShot = true;
