@@ -7,6 +7,6 @@ cd "$(dirname "$0")"
 dotnet build Photo.sln -c Release
 export MONO_IOMAP=all PATH="$PWD/stubs:$PATH"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.22.0/tools/nunit3-console.exe"
-xvfb-run -a mono "$runner" --noresult \
+xvfb-run -a mono "$runner" --inprocess --noresult \
   tests/VbTests/bin/Release/net48/VbTests.dll \
   tests/ModTests/bin/Release/net48/ModTests.dll
