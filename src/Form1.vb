@@ -175,7 +175,7 @@ Public Class Form1
                             tn_flag = 1
                             ' The taller form makes room for the thumbnail box, which sits below
                             ' the normal form height; clean_screen restores it to 288.
-                            System.Windows.Forms.Form.ActiveForm.Height = 432
+                            Me.Height = 432
                             PictureBox1.BorderStyle = BorderStyle.Fixed3D
                         End If
                         copy()
@@ -355,7 +355,7 @@ Public Class Form1
         StatusBar1.Text = "Transfer Complete"
         clean_screen()
         ' Explorer opens on the dated destination folder once copying is done.
-        process = System.Diagnostics.Process.Start("Explorer.exe ", file1)
+        process = System.Diagnostics.Process.Start("Explorer.exe", """" & file1 & """")
 
     End Sub 'end complete
 
@@ -370,7 +370,7 @@ Public Class Form1
         ProgressBar1.Visible = False
 
         If tn_flag = 1 Then
-            System.Windows.Forms.Form.ActiveForm.Height = 288
+            Me.Height = 288
         End If
 
         If Del_flag = 1 Then
