@@ -228,7 +228,7 @@ Public Class Form1
     End Sub
 
     Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
-        System.Diagnostics.Process.Start("http:\\www.photo-tool.example\photo\index.htm")
+        System.Diagnostics.Process.Start("Explorer.exe", """http:\\www.photo-tool.example\photo\index.htm""")
     End Sub
 
     Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
@@ -427,7 +427,7 @@ Public Class Form1
     End Sub
 
     Private Sub btn_buy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_buy.Click
-        System.Diagnostics.Process.Start("https://www.paypal.com/cgi-bin/webscr?cmd=_s-xclick&hosted_button_id=YOUR_BUTTON_ID")
+        System.Diagnostics.Process.Start("Explorer.exe", """https://www.paypal.com/cgi-bin/webscr?cmd=_s-xclick&hosted_button_id=YOUR_BUTTON_ID""")
     End Sub
 
     Private Sub Source3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Source3.CheckedChanged

@@ -88,7 +88,7 @@ Public Class RegistrationForm
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Me.LinkLabel1.LinkVisited = True
-        System.Diagnostics.Process.Start("http://www.vendor-site.example/photo")
+        System.Diagnostics.Process.Start("Explorer.exe", """http://www.vendor-site.example/photo""")
     End Sub
 
 
