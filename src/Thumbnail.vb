@@ -22,7 +22,8 @@ Public Class Thumbnail
 
             ' The path is trimmed; other readers may still open the file meanwhile.
             objStream = New IO.FileStream(path.Trim, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
-            Image1Thumb = System.Drawing.Image.FromStream(objStream, False)
+            ' Mono's libgdiplus reads EXIF properties only from a file, so the image is loaded by path.
+            Image1Thumb = System.Drawing.Image.FromFile(path.Trim.Replace("\", IO.Path.DirectorySeparatorChar))
 
             '20507 = &H501b = PropertyTagThumbnailImage
 

@@ -12,6 +12,15 @@ Public Class ThumbnailTests
         Assert.IsNull(New Thumbnail().GetThumbnail(path))
     End Sub
 
+    ' A camera's photo gives the small picture embedded in its EXIF block.
+    <Test>
+    Public Sub PhotoWithExifThumbnailGivesTheEmbeddedPicture()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "vbtests_camera.JPG")
+        FormTests.WritePhoto(path)
+        Dim thumb As System.Drawing.Image = New Thumbnail().GetThumbnail(path)
+        Assert.AreEqual(New System.Drawing.Size(16, 12), thumb.Size)
+    End Sub
+
     ' A missing file is reported to the caller rather than swallowed.
     <Test>
     Public Sub MissingPhotoThrows()
