@@ -31,6 +31,7 @@ Public Class FormTests
         For Each f As Form In forms
             f.Dispose()
         Next
+        Directory.Delete(root, True)
     End Sub
 
     ' Records each message box and answers it as a user carrying on would (never Cancel or Abort,
