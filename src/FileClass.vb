@@ -12,14 +12,14 @@ Public Class FileClass
             Return ""
         End If
         Dim FileName As String = dir.getfilename()
-        Dim DocumentToOpen As New FileStream(FileName, FileMode.Open, FileAccess.Read)
-
-        Dim DocumentStreamReader As StreamReader
-
-        DocumentStreamReader = New StreamReader(DocumentToOpen)
-
-        i = 1
         Try
+            Dim DocumentToOpen As New FileStream(FileName, FileMode.Open, FileAccess.Read)
+
+            Dim DocumentStreamReader As StreamReader
+
+            DocumentStreamReader = New StreamReader(DocumentToOpen)
+
+            i = 1
             Do While (i < 29)
                 If i = 1 Then
                     ReadLineRecord(1) = ReadLineRecord(1) & DocumentStreamReader.ReadLine()

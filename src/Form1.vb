@@ -171,6 +171,7 @@ Public Class Form1
                             ' adds another, so the maximum doubles when backup is on.
                             ProgressBar1.Maximum = 2 * Count
                         End If
+                        tn_flag = 0
                         If CheckBox1.Checked = True Then
                             tn_flag = 1
                             ' The taller form makes room for the thumbnail box, which sits below

@@ -217,6 +217,8 @@ Class SetupForm
             p1.Close()
         Catch ex As System.IO.IOException
             MsgBox(ex.Message)
+        Finally
+            f1.Close()
         End Try
         ' Closing this form and opening a new Form1 is how both OK and Cancel return to the main
         ' window.

@@ -16,9 +16,9 @@ Public Class Thumbnail
     
     Public Function GetThumbnail(ByVal path As String) As System.Drawing.Image
 
+        Dim objStream As System.IO.Stream
         Try
             Dim Image1Thumb As System.Drawing.Image
-            Dim objStream As System.IO.Stream
 
             ' The path is trimmed; other readers may still open the file meanwhile.
             objStream = New IO.FileStream(path.Trim, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
@@ -61,6 +61,8 @@ Public Class Thumbnail
 
         Catch ex As Exception
 
+            ' A file that is not an image fails after the stream is open, so it is closed here.
+            If objStream IsNot Nothing Then objStream.Close()
             Throw ex
 
         End Try

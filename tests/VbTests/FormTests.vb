@@ -164,6 +164,8 @@ Public Class FormTests
         Assert.AreEqual("My video camera", C(f, "Source5").Text)
         Assert.IsFalse(C(f, "Source2").Enabled)
         Assert.IsFalse(File.Exists(settings))
+        ' Settings that are not there read as empty lines.
+        Assert.IsNull(New FileClass().ReadText()(28))
     End Sub
 
     <Test>
