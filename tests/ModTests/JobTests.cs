@@ -4,6 +4,7 @@ using System.Linq;
 using NUnit.Framework;
 using Photo;
 using RimWorld;
+using RimWorld.Planet;
 using UnityEngine;
 using Verse;
 using Verse.Sound;
@@ -102,6 +103,12 @@ namespace ModTests
             Assert.That(DialogOpen, Is.False);
             // The same event key queues no second photo.
             Assert.That(Comp.TryQueueAutoEventPhoto("AutoEvent.FirstRecruitedColonist", "Photo.AutoEvent.FirstRecruitedColonist", new LookTargets(p)), Is.False);
+            // Without look targets (dev mode logging them), the given pawn is the one described.
+            Prefs.DevMode = true;
+            Assert.That(Comp.TryQueueAutoEventPhoto("AutoEvent.Y", "Photo.AutoEvent.FirstRecruitedColonist", null, true, p), Is.True);
+            Prefs.DevMode = false;
+            Root.Frame(6);
+            Assert.That(Comp.Datas.Last().desc, Does.Contain(p.Label));
             // The automatic photo does not eat the next key shot's dialog.
             UIScript.PressScreenshotKey();
             Root.Frame(2);
@@ -119,6 +126,31 @@ namespace ModTests
             Root.Tick(60000);
             Root.Frame(3);
             Assert.That(Comp.Datas.Single().name, Does.StartWith("New Hope"));
+            // The camera cuts to the spot, so the next frame's shot shows it.
+            Assert.That(CameraJumper.lastMode, Is.EqualTo(CameraJumper.MovementMode.Cut));
+        }
+
+        [Test]
+        public void LavaCraterMapIsPhotographedUnderItsOwnName()
+        {
+            Comp.TryAddAutoTakePhotoMark("Photo.AutoEvent.FirstReachedFrozenRuins");
+            var tile = Find.WorldGrid.AddTile(new Tile { biome = DefDatabase<BiomeDef>.GetNamed("TemperateForest"), Landmark = new Landmark { def = MADefOf.LavaCrater } });
+            MapGenerator.GenerateMap(new IntVec3(50, 1, 50), new Settlement { Tile = tile, faction = Faction.OfPlayer }, DefDatabase<MapGeneratorDef>.GetNamed("Base_Player"));
+            Root.Frame(6);
+            Assert.That(Comp.Datas.Single().name, Is.EqualTo("Photo.AutoEvent.FirstReachedLavaCrater".Translate().ToString()));
+        }
+
+        [Test]
+        public void PromotionToCountIsPhotographedButNotALowerOrRemovedTitle()
+        {
+            var pawn = Find.CurrentMap.mapPawns.FreeColonistsSpawned[0];
+            var empire = Current.Game.factions[1];
+            pawn.royalty.SetTitle(empire, DefDatabase<RoyalTitleDef>.GetNamed("Praetor"), false);
+            pawn.royalty.SetTitle(empire, null, false);
+            Assert.That(Comp.HasAutoTakePhotoMark("AutoEvent.FirstPromotedToCount"), Is.False);
+            pawn.royalty.SetTitle(empire, DefDatabase<RoyalTitleDef>.GetNamed("Count"), false);
+            Root.Frame(6);
+            Assert.That(Comp.Datas.Single().name, Is.EqualTo("Photo.AutoEvent.FirstPromotedToCount".Translate().ToString()));
         }
 
         [Test]

@@ -180,7 +180,7 @@ public class GameComponent_Photo : GameComponent
         }
         if (Prefs.DevMode)
         {
-            Log.Message(lookTargets.TryGetPrimaryTarget().ToString() + "," + targetPawn?.Label);
+            Log.Message(lookTargets?.TryGetPrimaryTarget().ToString() + "," + targetPawn?.Label);
         }
         Find.ScreenshotModeHandler.Active = true;
 
@@ -204,6 +204,7 @@ public class GameComponent_Photo : GameComponent
 
         if (targetMap == null)
         {
+            Find.ScreenshotModeHandler.Active = false;
             return false;
         }
 
@@ -228,7 +229,7 @@ public class GameComponent_Photo : GameComponent
         pendingAutoEventLabelKey = eventLabelKey;
         // A pawn under the look target takes precedence; targetPawn is used only when there is
         // none.
-        target = lookTargets.TryGetPrimaryTarget().Pawn;
+        target = lookTargets?.TryGetPrimaryTarget().Pawn;
         if (target == null)
         {
             target = targetPawn;
@@ -461,7 +462,7 @@ public class GameComponent_Photo : GameComponent
             targetCell = targetMap.Center;
         }
 
-        CameraJumper.TryJump(targetCell, targetMap, CameraJumper.MovementMode.Pan);
+        CameraJumper.TryJump(targetCell, targetMap, CameraJumper.MovementMode.Cut);
         ApplyColonyPhotoZoom(settings.colonyPhotoZoom);
         Find.ScreenshotModeHandler.Active = true;
 
@@ -628,6 +629,8 @@ public class GameComponent_Photo : GameComponent
         Scribe_Collections.Look(ref autoTakePhotoMarks, "autoTakePhotoMarks", LookMode.Value);
         Scribe_Values.Look(ref nextAutoTakeColonyPhotoTick, "nextAutoTakeColonyPhotoTick", -1);
         Scribe_Values.Look(ref pendingAutoEventPhotoFrame, "pendingAutoEventPhotoFrame", 0);
+        // Frame numbers restart with each session, so a photo pending in the save is due at once.
+        if (Scribe.mode == LoadSaveMode.LoadingVars) pendingAutoEventPhotoFrame = Math.Min(pendingAutoEventPhotoFrame, Time.frameCount);
         Scribe_Values.Look(ref pendingAutoEventLabelKey, "pendingAutoEventLabelKey");
         Scribe_Values.Look( ref customDesc, "customDesc");
         Scribe_References.Look(ref target, "target");

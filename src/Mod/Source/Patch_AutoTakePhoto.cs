@@ -472,7 +472,7 @@ public static class Patch_AutoTakePhoto
             TakePhoto_TileMutator(__result,MADefOf.AncientRuins_Frozen, "Photo.AutoEvent.FirstReachedFrozenRuins");
 
             // 独特地景（双Q地块）
-            TakePhoto_Landmark(__result, MADefOf.LavaCrater, "Photo.AutoEvent.FirstReachedFrozenRuins");
+            TakePhoto_Landmark(__result, MADefOf.LavaCrater, "Photo.AutoEvent.FirstReachedLavaCrater");
         }
     }
 
@@ -1115,8 +1115,8 @@ public static class Patch_AutoTakePhoto
     public static void SetTitle(RoyalTitleDef title, Pawn ___pawn)
     {
         // Harmony injects the tracker's private pawn field through the ___pawn parameter. Only the
-        // title def named Praetor queues.
-        if (title.defName == "Praetor")
+        // title def named Count queues; a removed title (null) does not.
+        if (title?.defName == "Count")
         {
             TryQueueIfMissing("AutoEvent.FirstPromotedToCount",
                       "Photo.AutoEvent.FirstPromotedToCount",
