@@ -182,7 +182,6 @@ public class GameComponent_Photo : GameComponent
         {
             Log.Message(lookTargets?.TryGetPrimaryTarget().ToString() + "," + targetPawn?.Label);
         }
-        Find.ScreenshotModeHandler.Active = true;
 
         Map targetMap = Find.CurrentMap;
         IntVec3 targetCell = IntVec3.Invalid;
@@ -204,9 +203,9 @@ public class GameComponent_Photo : GameComponent
 
         if (targetMap == null)
         {
-            Find.ScreenshotModeHandler.Active = false;
             return false;
         }
+        Find.ScreenshotModeHandler.Active = true;
 
         if (!targetCell.IsValid || !targetCell.InBounds(targetMap))
         {
