@@ -82,7 +82,7 @@ public class Dialog_TakePhotoMeta : Window
             }
             else if (Current.Game != null)
             {
-                var gameComp = GameComponent_Photo.Instacne;
+                var gameComp = GameComponent_Photo.Instance;
                 gameComp?.TakePhoto(photoName, photoDesc);
             }
             Close();

@@ -24,8 +24,7 @@ namespace Photo;
 public class GameComponent_Photo : GameComponent
 {
     /// <summary>
-    /// Set by the constructor, so it points at the most recently constructed component, and
-    /// Instacne returns the same object.
+    /// Set by the constructor, so it points at the most recently constructed component.
     /// </summary>
     public static GameComponent_Photo Instance;
 
@@ -38,7 +37,6 @@ public class GameComponent_Photo : GameComponent
     /// at most one queued photo per game.
     /// </summary>
     private List<string> autoTakePhotoMarks = new List<string>();
-    public static GameComponent_Photo Instacne => Instance;
 
     public List<PhotoData> Datas => datas;
 

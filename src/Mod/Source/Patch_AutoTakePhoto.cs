@@ -36,7 +36,7 @@ public static class Patch_AutoTakePhoto
     /// Reads the static instance on every access instead of caching it, so hooks always see the
     /// currently loaded game's component. Every caller treats null as "do nothing".
     /// </summary>
-    private static GameComponent_Photo? Component => GameComponent_Photo.Instacne;
+    private static GameComponent_Photo? Component => GameComponent_Photo.Instance;
 
     /// <summary>
     /// Central gate: returns without queuing when there is no component or the mark key is already
