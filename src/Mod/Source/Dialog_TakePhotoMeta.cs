@@ -82,8 +82,7 @@ public class Dialog_TakePhotoMeta : Window
             }
             else if (Current.Game != null)
             {
-                var gameComp = GameComponent_Photo.Instance;
-                gameComp?.TakePhoto(photoName, photoDesc);
+                GameComponent_Photo.Instance?.TakePhoto(photoName, photoDesc);
             }
             Close();
         }

@@ -122,31 +122,25 @@ public class GameComponent_Photo : GameComponent
         // GameComponentUpdate.
         Find.ScreenshotModeHandler.Active = true;
 
-        try
-        {
-            datas.Add(new PhotoData(safeName, desc, GetGameDateString(Find.CurrentMap), GetColonyName(Find.CurrentMap)));
+        datas.Add(new PhotoData(safeName, desc, GetGameDateString(Find.CurrentMap), GetColonyName(Find.CurrentMap)));
 
-            // Reusing a name points at the same file. Dropping its missing mark and its cached
-            // texture makes the album reload the new image instead of showing the old one.
-            string path = GetPhotoPath(safeName);
-            missingPhotoPaths.Remove(path);
-            if (photoTextureCache.TryGetValue(path, out Texture2D cached) && cached != null)
-            {
-                UnityEngine.Object.Destroy(cached);
-                photoTextureCache.Remove(path);
-            }
-            // The game's saved-to-path message is suppressed only when the setting explicitly
-            // turns it off.
-            if (PhotoMod.Settings != null && !PhotoMod.Settings.showSavedToPathMessage)
-            {
-                suppressMessageField?.SetValue(null, true);
-            }
-            ScreenshotTaker.TakeNonSteamShot(safeName);
-                disableScreenshotModeAtFrame = Time.frameCount + 10;
-        }
-        finally
+        // Reusing a name points at the same file. Dropping its missing mark and its cached
+        // texture makes the album reload the new image instead of showing the old one.
+        string path = GetPhotoPath(safeName);
+        missingPhotoPaths.Remove(path);
+        if (photoTextureCache.TryGetValue(path, out Texture2D cached) && cached != null)
         {
+            UnityEngine.Object.Destroy(cached);
+            photoTextureCache.Remove(path);
         }
+        // The game's saved-to-path message is suppressed only when the setting explicitly
+        // turns it off.
+        if (PhotoMod.Settings != null && !PhotoMod.Settings.showSavedToPathMessage)
+        {
+            suppressMessageField?.SetValue(null, true);
+        }
+        ScreenshotTaker.TakeNonSteamShot(safeName);
+        disableScreenshotModeAtFrame = Time.frameCount + 10;
     }
 
     public void TakePhoto_NoMetaDialog(string name, string desc)
@@ -308,10 +302,9 @@ public class GameComponent_Photo : GameComponent
 
         var name = labelKey.Translate().ToString();
 
-        string title = name;
         // The NoMetaDialog path stops the naming dialog from opening after an automatic event
         // shot.
-        TakePhoto_NoMetaDialog(title, desc);
+        TakePhoto_NoMetaDialog(name, desc);
     }
 
     /// <summary>

@@ -723,11 +723,7 @@ public static class Patch_AutoTakePhoto
                 Action? originalAction = option.action;
                 option.action = delegate
                 {
-                    System.Action? action = originalAction;
-                    if (action != null)
-                    {
-                        action();
-                    }
+                    originalAction?.Invoke();
 
                     // The kidnapped pawn is read when the option is chosen, not when the list is
                     // built.

@@ -47,17 +47,13 @@ public class PhotoMod : Mod
             ref Settings.colonyPhotoIntervalDays, ref Settings.colonyPhotoIntervalDaysBuffer, 0f, 9999f);
         listing.Gap();
         listing.Label("Photo.Settings.ColonyZoom".Translate(Settings.colonyPhotoZoom.ToString()));
-        float colonyZoom = Settings.colonyPhotoZoom;
         // The slider result is written straight back, so changes apply to the next automatic photo
         // without any separate save step here.
-        colonyZoom = listing.Slider(colonyZoom, 0f, 10f);
-        Settings.colonyPhotoZoom = colonyZoom;
+        Settings.colonyPhotoZoom = listing.Slider(Settings.colonyPhotoZoom, 0f, 10f);
 
         listing.Gap();
         listing.Label("Photo.Settings.EventZoom".Translate(Settings.eventPhotoZoom.ToString()));
-        float eventZoom = Settings.eventPhotoZoom;
-        eventZoom = listing.Slider(eventZoom, 0f, 10f);
-        Settings.eventPhotoZoom = eventZoom;
+        Settings.eventPhotoZoom = listing.Slider(Settings.eventPhotoZoom, 0f, 10f);
         listing.End();
     }
 }

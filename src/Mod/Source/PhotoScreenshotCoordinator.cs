@@ -53,11 +53,7 @@ public static class PhotoScreenshotCoordinator
     /// </summary>
     static PhotoScreenshotCoordinator()
     {
-        var cb = Callback<ScreenshotReady_t>.Create(OnScreenshotReady);
-        if (cb != null)
-        {
-            screenshotReadyCallback = cb;
-        }
+        screenshotReadyCallback = Callback<ScreenshotReady_t>.Create(OnScreenshotReady);
     }
 
     private static void OnScreenshotReady(ScreenshotReady_t param)
