@@ -23,7 +23,7 @@ namespace Photo;
 /// The class-level attribute marks this type as a patch container, while each method's own
 /// attribute names the game method it hooks.
 /// </summary>
-[HarmonyLib.HarmonyPatch]
+[HarmonyPatch]
 public static class Patch_AutoTakePhoto
 {
     /// <summary>
@@ -135,7 +135,7 @@ public static class Patch_AutoTakePhoto
     /// names to milestones and reuses the letter's own look targets. Unlisted names fall through
     /// the switch without effect, and a null def exits early.
     /// </summary>
-    [HarmonyLib.HarmonyPatch(typeof(IncidentWorker), "SendIncidentLetter", new Type[]
+    [HarmonyPatch(typeof(IncidentWorker), "SendIncidentLetter", new Type[]
     {
         typeof(TaggedString),
         typeof(TaggedString),
@@ -145,7 +145,7 @@ public static class Patch_AutoTakePhoto
         typeof(IncidentDef),
         typeof(NamedArgument[])
     })]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPrefix]
     public static void IncidentWorker_SendIncidentLetter_Prefix(IncidentParms parms, LookTargets? lookTargets, IncidentDef? def)
     {
         if (def == null || Current.ProgramState != ProgramState.Playing)
@@ -179,14 +179,14 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(LetterStack), "ReceiveLetter", new Type[]
+    [HarmonyPatch(typeof(LetterStack), "ReceiveLetter", new Type[]
     {
         typeof(Letter),
         typeof(string),
         typeof(int),
         typeof(bool)
     })]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPostfix]
     public static void LetterStack_ReceiveLetter_Postfix(Letter let)
     {
         if (let == null || Current.ProgramState != ProgramState.Playing)
@@ -200,8 +200,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(QuestManager), "Add")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(QuestManager), "Add")]
+    [HarmonyPostfix]
     public static void QuestManager_Add_Postfix(Quest quest)
     {
         if (quest == null || quest.root == null || Current.ProgramState != ProgramState.Playing)
@@ -217,12 +217,12 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(HistoryEventsManager), "RecordEvent", new Type[]
+    [HarmonyPatch(typeof(HistoryEventsManager), "RecordEvent", new Type[]
     {
         typeof(HistoryEvent),
         typeof(bool)
     })]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPostfix]
     public static void HistoryEventsManager_RecordEvent_Postfix(HistoryEvent historyEvent)
     {
         if (Current.ProgramState != ProgramState.Playing)
@@ -242,12 +242,12 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn), "Kill", new Type[]
+    [HarmonyPatch(typeof(Pawn), "Kill", new Type[]
     {
         typeof(DamageInfo?),
         typeof(Hediff)
     })]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPostfix]
     public static void Pawn_Kill_Postfix(Pawn __instance)
     {
         if (__instance == null || Current.ProgramState != ProgramState.Playing)
@@ -351,8 +351,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(UnnaturalCorpseTracker), "Notify_AwokenAttackStarting")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(UnnaturalCorpseTracker), "Notify_AwokenAttackStarting")]
+    [HarmonyPostfix]
     public static void UnnaturalCorpseTracker_Notify_AwokenAttackStarting_Postfix(UnnaturalCorpseTracker __instance)
     {
         if (__instance == null || Current.ProgramState != ProgramState.Playing)
@@ -371,16 +371,16 @@ public static class Patch_AutoTakePhoto
             new LookTargets(awokenPawn));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(RimWorld.QuestGen.QuestPart_MetalHell), "GenerateMetalHellAndSkipPawn")]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPatch(typeof(RimWorld.QuestGen.QuestPart_MetalHell), "GenerateMetalHellAndSkipPawn")]
+    [HarmonyPrefix]
     public static void QuestPart_MetalHell_GenerateMetalHellAndSkipPawn_Prefix()
     {
         TryQueueIfMissing("AutoEvent.EnteredVoidNodeMap", "Photo.AutoEvent.VoidEndingStarted", 
             new LookTargets(Find.Anomaly?.monolith));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(QuestPart_Delay), "DelayFinished")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(QuestPart_Delay), "DelayFinished")]
+    [HarmonyPostfix]
     public static void QuestPart_ShuttleDelay_DelayFinished_Postfix(QuestPart_Delay __instance)
     {
         QuestPart_ShuttleDelay? shuttleDelay = __instance as QuestPart_ShuttleDelay;
@@ -406,8 +406,8 @@ public static class Patch_AutoTakePhoto
             photoTargets);
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(MapGenerator), "GenerateMap")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(MapGenerator), "GenerateMap")]
+    [HarmonyPostfix]
     public static void MapGenerator_GenerateMap_Postfix(Map __result)
     {
         if (__result == null || Current.ProgramState != ProgramState.Playing)
@@ -560,8 +560,8 @@ public static class Patch_AutoTakePhoto
     }
 
 
-    [HarmonyLib.HarmonyPatch(typeof(ShipCountdown), nameof(ShipCountdown.InitiateCountdown), new Type[] { typeof(Building) })]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(ShipCountdown), nameof(ShipCountdown.InitiateCountdown), new Type[] { typeof(Building) })]
+    [HarmonyPostfix]
     public static void ShipCountdown_InitiateCountdown_Postfix(Building launchingShipRoot)
     {
         if (Current.ProgramState != ProgramState.Playing)
@@ -574,8 +574,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(launchingShipRoot));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(ShipCountdown), "CountdownEnded")]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPatch(typeof(ShipCountdown), "CountdownEnded")]
+    [HarmonyPrefix]
     public static void ShipCountdown_CountdownEnded_Prefix()
     {
         if (Current.ProgramState != ProgramState.Playing)
@@ -587,8 +587,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(Find.CurrentMap?.Center ?? IntVec3.Invalid, Find.CurrentMap));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(ArchonexusCountdown), "EndGame")]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPatch(typeof(ArchonexusCountdown), "EndGame")]
+    [HarmonyPrefix]
     public static void ArchonexusCountdown_EndGame_Prefix()
     {
         if (Current.ProgramState != ProgramState.Playing)
@@ -601,8 +601,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(Find.CurrentMap?.Center ?? IntVec3.Invalid, Find.CurrentMap));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(QuestPart_NewColony), "InitMoveColony")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(QuestPart_NewColony), "InitMoveColony")]
+    [HarmonyPostfix]
     public static void MoveColonyUtility()
     {
         if (Current.ProgramState != ProgramState.Playing)
@@ -623,8 +623,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(CompBladelinkWeapon), nameof(CompBladelinkWeapon.Notify_Equipped))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(CompBladelinkWeapon), nameof(CompBladelinkWeapon.Notify_Equipped))]
+    [HarmonyPostfix]
     public static void CompBladelinkWeapon_Notify_Equipped_Postfix(Pawn pawn)
     {
         if (pawn == null || Current.ProgramState != ProgramState.Playing)
@@ -651,8 +651,8 @@ public static class Patch_AutoTakePhoto
             pawn);
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(RecruitUtility), nameof(RecruitUtility.Recruit))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(RecruitUtility), nameof(RecruitUtility.Recruit))]
+    [HarmonyPostfix]
     public static void RecruitUtility_Recruit_Postfix(Pawn pawn, Faction faction, Pawn recruiter)
     {
         if (pawn == null || faction != Faction.OfPlayer || Current.ProgramState != ProgramState.Playing)
@@ -684,8 +684,8 @@ public static class Patch_AutoTakePhoto
             pawn);
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Hediff_Mechlink), nameof(Hediff_Mechlink.PostAdd))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Hediff_Mechlink), nameof(Hediff_Mechlink.PostAdd))]
+    [HarmonyPostfix]
     public static void Hediff_Mechlink_PostAdd_Postfix(Hediff_Mechlink __instance)
     {
         if (__instance?.pawn == null || Current.ProgramState != ProgramState.Playing)
@@ -703,8 +703,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(__instance.pawn));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(ChoiceLetter_RansomDemand), "Choices", MethodType.Getter)]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(ChoiceLetter_RansomDemand), "Choices", MethodType.Getter)]
+    [HarmonyPostfix]
     public static void ChoiceLetter_RansomDemand_Choices_Postfix(ChoiceLetter_RansomDemand __instance, ref IEnumerable<DiaOption> __result)
     {
         if (__instance == null || __result == null || Current.ProgramState != ProgramState.Playing)
@@ -715,7 +715,7 @@ public static class Patch_AutoTakePhoto
         List<DiaOption> patchedOptions = new List<DiaOption>();
         foreach (DiaOption option in __result)
         {
-            System.String? text = option != null ? Traverse.Create(option).Field("text").GetValue<System.String>() : null;
+            string? text = option != null ? Traverse.Create(option).Field("text").GetValue<string>() : null;
             if (option != null && text == (string)"RansomDemand_Accept".Translate())
             {
                 // The original action is captured in a local before it is replaced. If the
@@ -742,8 +742,8 @@ public static class Patch_AutoTakePhoto
         __result = patchedOptions;
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(QualityUtility), nameof(QualityUtility.SendCraftNotification))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(QualityUtility), nameof(QualityUtility.SendCraftNotification))]
+    [HarmonyPostfix]
     public static void QualityUtility_SendCraftNotification_Postfix(Thing thing, Pawn worker)
     {
         if (thing == null || worker == null || Current.ProgramState != ProgramState.Playing)
@@ -767,8 +767,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(thing));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Recipe_Surgery), "CheckSurgeryFail")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Recipe_Surgery), "CheckSurgeryFail")]
+    [HarmonyPostfix]
     public static void Recipe_Surgery_CheckSurgeryFail_Postfix(Pawn surgeon, Pawn patient, bool __result)
     {
         if (!__result || surgeon == null || patient == null || Current.ProgramState != ProgramState.Playing)
@@ -786,8 +786,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(patient));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Verse.AI.MentalStateHandler), nameof(Verse.AI.MentalStateHandler.TryStartMentalState))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Verse.AI.MentalStateHandler), nameof(Verse.AI.MentalStateHandler.TryStartMentalState))]
+    [HarmonyPostfix]
     public static void MentalStateHandler_TryStartMentalState_Postfix(MentalStateDef stateDef, bool causedByMood, bool __result, Verse.AI.MentalStateHandler __instance)
     {
         if (!__result || !causedByMood || stateDef == null || __instance == null || Current.ProgramState != ProgramState.Playing)
@@ -809,8 +809,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn_IdeoTracker), nameof(Pawn_IdeoTracker.SetIdeo))]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPatch(typeof(Pawn_IdeoTracker), nameof(Pawn_IdeoTracker.SetIdeo))]
+    [HarmonyPrefix]
     public static void Pawn_IdeoTracker_SetIdeo_Prefix(Pawn_IdeoTracker __instance, Ideo ideo, ref Pawn? __state)
     {
         Pawn? pawn = Traverse.Create(__instance).Field("pawn").GetValue<Pawn>();
@@ -826,8 +826,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn_IdeoTracker), nameof(Pawn_IdeoTracker.SetIdeo))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Pawn_IdeoTracker), nameof(Pawn_IdeoTracker.SetIdeo))]
+    [HarmonyPostfix]
     public static void Pawn_IdeoTracker_SetIdeo_Postfix(Pawn? __state)
     {
         if (__state != null)
@@ -838,12 +838,12 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(HistoryEventsManager), "RecordEvent", new Type[]
+    [HarmonyPatch(typeof(HistoryEventsManager), "RecordEvent", new Type[]
     {
         typeof(HistoryEvent),
         typeof(bool)
     })]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPostfix]
     public static void HistoryEventsManager_RecordEvent_Additional_Postfix(HistoryEvent historyEvent)
     {
         if (historyEvent.def == null || Current.ProgramState != ProgramState.Playing)
@@ -884,8 +884,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(RimWorld.ThingStyleHelper), nameof(RimWorld.ThingStyleHelper.SetEverSeenByPlayer))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(ThingStyleHelper), nameof(ThingStyleHelper.SetEverSeenByPlayer))]
+    [HarmonyPostfix]
     public static void ThingStyleHelper_SetEverSeenByPlayer_Postfix(Thing thing, bool everSeenByPlayer)
     {
         if (!everSeenByPlayer || thing == null || Current.ProgramState != ProgramState.Playing)
@@ -901,8 +901,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(CompCerebrexCore), "DeactivateCore")]
-    [HarmonyLib.HarmonyPrefix]
+    [HarmonyPatch(typeof(CompCerebrexCore), "DeactivateCore")]
+    [HarmonyPrefix]
     public static void CompCerebrexCore_DeactivateCore_Prefix(CompCerebrexCore __instance)
     {
         if (__instance == null || Current.ProgramState != ProgramState.Playing)
@@ -921,8 +921,8 @@ public static class Patch_AutoTakePhoto
             new LookTargets(coreThing));
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn_RoyaltyTracker), "TryUpdateTitle")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Pawn_RoyaltyTracker), "TryUpdateTitle")]
+    [HarmonyPostfix]
     public static void Pawn_RoyaltyTracker_TryUpdateTitle_Postfix(Pawn_RoyaltyTracker __instance, bool __result)
     {
         if (!__result || __instance == null || Current.ProgramState != ProgramState.Playing)
@@ -940,8 +940,8 @@ public static class Patch_AutoTakePhoto
     }
 
 
-    [HarmonyLib.HarmonyPatch(typeof(RitualOutcomeEffectWorker_GravshipLaunch), "Apply")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(RitualOutcomeEffectWorker_GravshipLaunch), "Apply")]
+    [HarmonyPostfix]
     public static void RitualOutcomeEffectWorker_GravshipLaunch_Apply_Postfix(float progress, LordJob_Ritual jobRitual)
     {
         // Only a launch with progress of at least 1 counts. The ritual's selected target is passed
@@ -959,8 +959,8 @@ public static class Patch_AutoTakePhoto
             jobRitual.selectedTarget);
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn), nameof(Pawn.SpawnSetup))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Pawn), nameof(Pawn.SpawnSetup))]
+    [HarmonyPostfix]
     public static void Pawn_SpawnSetup_Postfix(Pawn __instance, Map map, bool respawningAfterLoad)
     {
         // Spawns that restore a saved game are ignored, so a loaded creature does not count as
@@ -992,8 +992,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(Pawn), nameof(Pawn.SetFaction))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Pawn), nameof(Pawn.SetFaction))]
+    [HarmonyPostfix]
     public static void Pawn_SetFaction_Postfix(Pawn __instance, Faction newFaction)
     {
         // Only changes into the player faction count. Animals are matched by kind and return
@@ -1040,8 +1040,8 @@ public static class Patch_AutoTakePhoto
         }
     }
 
-    [HarmonyLib.HarmonyPatch(typeof(WindowStack), nameof(WindowStack.Notify_GameStartDialogClosed))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(WindowStack), nameof(WindowStack.Notify_GameStartDialogClosed))]
+    [HarmonyPostfix]
     public static void Notify_GameStartDialogClosed()
     {
         // Skips the mark system and writes directly into the component. The zoom comes from
@@ -1059,8 +1059,8 @@ public static class Patch_AutoTakePhoto
     }
 
     // 被捕捉
-    [HarmonyLib.HarmonyPatch(typeof(CompHoldingPlatformTarget), nameof(CompHoldingPlatformTarget.Notify_HeldOnPlatform))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(CompHoldingPlatformTarget), nameof(CompHoldingPlatformTarget.Notify_HeldOnPlatform))]
+    [HarmonyPostfix]
     public static void Notify_HeldOnPlatform(CompHoldingPlatformTarget __instance)
     {
         // No program-state check is made. The held entity's parent thing is framed.
@@ -1070,8 +1070,8 @@ public static class Patch_AutoTakePhoto
     }
 
     // 棍状植物召唤
-    [HarmonyLib.HarmonyPatch(typeof(CompTreeConnection), nameof(CompTreeConnection.ConnectToPawn))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(CompTreeConnection), nameof(CompTreeConnection.ConnectToPawn))]
+    [HarmonyPostfix]
     public static void ConnectToPawn(CompTreeConnection __instance)
     {
         // The two checks are independent, and a tree matching neither def queues nothing.
@@ -1090,8 +1090,8 @@ public static class Patch_AutoTakePhoto
     }
 
     // 完成高质量的信仰角色转换仪式
-    [HarmonyLib.HarmonyPatch(typeof(RitualOutcomeEffectWorker_FromQuality), "GetQuality")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(RitualOutcomeEffectWorker_FromQuality), "GetQuality")]
+    [HarmonyPostfix]
     public static void GetQuality(RitualOutcomeEffectWorker_FromQuality __instance, float progress, LordJob_Ritual jobRitual, float __result)
     {
         // Reads the quality the patched method returned. Example: 0.95 passes and 0.9 does not,
@@ -1106,8 +1106,8 @@ public static class Patch_AutoTakePhoto
     }
 
     // 晋升伯爵
-    [HarmonyLib.HarmonyPatch(typeof(Pawn_RoyaltyTracker), nameof(Pawn_RoyaltyTracker.SetTitle))]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(Pawn_RoyaltyTracker), nameof(Pawn_RoyaltyTracker.SetTitle))]
+    [HarmonyPostfix]
     public static void SetTitle(RoyalTitleDef title, Pawn ___pawn)
     {
         // Harmony injects the tracker's private pawn field through the ___pawn parameter. Only the
@@ -1120,8 +1120,8 @@ public static class Patch_AutoTakePhoto
         }
     }
     // 尝试复活
-    [HarmonyLib.HarmonyPatch(typeof(RimWorld.ResurrectionUtility), "TryResurrect")]
-    [HarmonyLib.HarmonyPostfix]
+    [HarmonyPatch(typeof(RimWorld.ResurrectionUtility), "TryResurrect")]
+    [HarmonyPostfix]
     public static void ResurrectionUtility(Pawn pawn, bool __result)
     {
         // Only a resurrection that reported success on a spawned pawn is photographed.
@@ -1137,16 +1137,16 @@ public static class Patch_AutoTakePhoto
     /// Pairs a prefix and a postfix. The prefix stores the anomaly level in __state before
     /// activation, using -1 when no Anomaly component exists.
     /// </summary>
-    [HarmonyLib.HarmonyPatch(typeof(Building_VoidMonolith), nameof(Building_VoidMonolith.Activate))]
+    [HarmonyPatch(typeof(Building_VoidMonolith), nameof(Building_VoidMonolith.Activate))]
     public static class Patch_Building_VoidMonolith_Activate
     {
-        [HarmonyLib.HarmonyPrefix]
+        [HarmonyPrefix]
         public static void Prefix(ref int __state)
         {
             __state = Find.Anomaly?.Level ?? -1;
         }
 
-        [HarmonyLib.HarmonyPostfix]
+        [HarmonyPostfix]
         public static void Postfix(Building_VoidMonolith __instance, int __state)
         {
             if (__instance == null || Current.ProgramState != ProgramState.Playing)
@@ -1169,7 +1169,7 @@ public static class Patch_AutoTakePhoto
             LookTargets lookTargets = new LookTargets(__instance);
             if (reachedSecondLevel)
             {
-                Patch_AutoTakePhoto.TryQueueIfMissing("AutoEvent.MonolithSecondForm",
+                TryQueueIfMissing("AutoEvent.MonolithSecondForm",
                     "Photo.AutoEvent.MonolithSecondForm",
                     lookTargets);
                 // When both levels are crossed at once, only the second-form photo is queued. The
@@ -1177,12 +1177,12 @@ public static class Patch_AutoTakePhoto
                 // awakened milestone from then on.
                 if (reachedFirstLevel )
                 {
-                    Patch_AutoTakePhoto.Component?.TryAddAutoTakePhotoMark("AutoEvent.MonolithAwakened");
+                    Component?.TryAddAutoTakePhotoMark("AutoEvent.MonolithAwakened");
                 }
             }
             else if (reachedFirstLevel)
             {
-                Patch_AutoTakePhoto.TryQueueIfMissing("AutoEvent.MonolithAwakened",
+                TryQueueIfMissing("AutoEvent.MonolithAwakened",
                     "Photo.AutoEvent.MonolithAwakened",
                     lookTargets);
             }
@@ -1193,16 +1193,16 @@ public static class Patch_AutoTakePhoto
     /// Patches the PowerOn setter. The prefix records the value before assignment so the postfix
     /// can detect a change.
     /// </summary>
-    [HarmonyLib.HarmonyPatch(typeof(CompPowerTrader), nameof(CompPowerTrader.PowerOn), MethodType.Setter)]
+    [HarmonyPatch(typeof(CompPowerTrader), nameof(CompPowerTrader.PowerOn), MethodType.Setter)]
     public static class Patch_CompPowerTrader_set_PowerOn
     {
-        [HarmonyLib.HarmonyPrefix]
+        [HarmonyPrefix]
         public static void Prefix(CompPowerTrader __instance, ref bool __state)
         {
             __state = __instance != null && __instance.PowerOn;
         }
 
-        [HarmonyLib.HarmonyPostfix]
+        [HarmonyPostfix]
         public static void Postfix(CompPowerTrader __instance, bool __state, bool value)
         {
             // Proceeds only on an off-to-on change. Example: false to true passes; true to true,
@@ -1218,7 +1218,7 @@ public static class Patch_AutoTakePhoto
                 return;
             }
 
-            GameComponent_Photo? component = Patch_AutoTakePhoto.Component;
+            GameComponent_Photo? component = Component;
             if (component == null || component.HasAutoTakePhotoMark("AutoEvent.FirstPsychicEmitterPowered"))
             {
                 return;
@@ -1246,10 +1246,10 @@ public static class Patch_AutoTakePhoto
     /// Joins the game's screenshot key to the naming dialog: after the key's shot, tells
     /// PhotoScreenshotCoordinator whether Steam took it and on which frame.
     /// </summary>
-    [HarmonyLib.HarmonyPatch(typeof(ScreenshotTaker), "TakeShot")]
+    [HarmonyPatch(typeof(ScreenshotTaker), "TakeShot")]
     public static class Patch_ScreenshotTaker_TakeShot
     {
-        [HarmonyLib.HarmonyPostfix]
+        [HarmonyPostfix]
         public static void Postfix(int ___lastShotFrame)
         {
             PhotoScreenshotCoordinator.NotifyAfterTakeShot(Steamworks.SteamManager.Initialized, ___lastShotFrame);
