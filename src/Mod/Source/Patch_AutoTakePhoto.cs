@@ -481,19 +481,19 @@ public static class Patch_AutoTakePhoto
     /// spawned. HasMark is checked first so the colonist list is not touched once the milestone is
     /// recorded; TryQueueIfMissing repeats that check.
     /// </summary>
-    public static void TakePhoto_Biomes(Map __result,BiomeDef def, string key )
+    public static void TakePhoto_Biomes(Map map, BiomeDef def, string key)
     {
-        if ( __result.Biome == def  && !HasMark(key))
+        if ( map.Biome == def  && !HasMark(key))
         {
             LookTargets photoTargets = null;
-            if (__result.mapPawns.FreeColonistsSpawned.Any())
+            if (map.mapPawns.FreeColonistsSpawned.Any())
             {
-                photoTargets = __result.mapPawns.FreeColonistsSpawned.RandomElement();
+                photoTargets = map.mapPawns.FreeColonistsSpawned.RandomElement();
             }
           
             if (photoTargets == null)
             {
-                photoTargets = new LookTargets(__result.Center, __result);
+                photoTargets = new LookTargets(map.Center, map);
             }
             TryQueueIfMissing(key, key, photoTargets);
         }
@@ -503,19 +503,19 @@ public static class Patch_AutoTakePhoto
     /// Uses the same framing rules as TakePhoto_Biomes, but matches against the landmark def on the
     /// map's tile. The null-conditional chain also covers a null map.
     /// </summary>
-    public static void TakePhoto_Landmark(Map __result, LandmarkDef def, string key)
+    public static void TakePhoto_Landmark(Map map, LandmarkDef def, string key)
     {
-        if ( __result?.Tile.Tile?.Landmark?.def == def && !HasMark(key))
+        if ( map?.Tile.Tile?.Landmark?.def == def && !HasMark(key))
         {
             LookTargets photoTargets = null;
-            if (__result.mapPawns.FreeColonistsSpawned.Any())
+            if (map.mapPawns.FreeColonistsSpawned.Any())
             {
-                photoTargets = __result.mapPawns.FreeColonistsSpawned.RandomElement();
+                photoTargets = map.mapPawns.FreeColonistsSpawned.RandomElement();
             }
 
             if (photoTargets == null)
             {
-                photoTargets = new LookTargets(__result.Center, __result);
+                photoTargets = new LookTargets(map.Center, map);
             }
             TryQueueIfMissing(key, key, photoTargets);
         }
@@ -525,23 +525,23 @@ public static class Patch_AutoTakePhoto
     /// through the == true comparison. For the two vent mutators, a random vent building of the
     /// matching def replaces the colonist or center framing when one exists on the map.
     /// </summary>
-    public static void TakePhoto_TileMutator(Map __result, TileMutatorDef def, string key)
+    public static void TakePhoto_TileMutator(Map map, TileMutatorDef def, string key)
     {
-        if (__result?.Tile.Tile?.Mutators?.Contains(def) == true && !HasMark(key))
+        if (map?.Tile.Tile?.Mutators?.Contains(def) == true && !HasMark(key))
         {
             LookTargets photoTargets = null;
-            if (__result.mapPawns.FreeColonistsSpawned.Any())
+            if (map.mapPawns.FreeColonistsSpawned.Any())
             {
-                photoTargets = __result.mapPawns.FreeColonistsSpawned.RandomElement();
+                photoTargets = map.mapPawns.FreeColonistsSpawned.RandomElement();
             }
 
             if (photoTargets == null)
             {
-                photoTargets = new LookTargets(__result.Center, __result);
+                photoTargets = new LookTargets(map.Center, map);
             }
             if (def == MADefOf.AncientToxVent)
             {
-                var things = __result.listerThings.ThingsOfDef(ThingDefOf.AncientToxVent);
+                var things = map.listerThings.ThingsOfDef(ThingDefOf.AncientToxVent);
                 if (things.Any())
                 {
                     photoTargets = things.RandomElement();
@@ -549,7 +549,7 @@ public static class Patch_AutoTakePhoto
             }
             if (def == MADefOf.AncientSmokeVent)
             {
-                var things = __result.listerThings.ThingsOfDef(ThingDefOf.AncientSmokeVent);
+                var things = map.listerThings.ThingsOfDef(ThingDefOf.AncientSmokeVent);
                 if (things.Any())
                 {
                     photoTargets = things.RandomElement();
@@ -603,7 +603,7 @@ public static class Patch_AutoTakePhoto
 
     [HarmonyPatch(typeof(QuestPart_NewColony), "InitMoveColony")]
     [HarmonyPostfix]
-    public static void MoveColonyUtility()
+    public static void QuestPart_NewColony_InitMoveColony_Postfix()
     {
         if (Current.ProgramState != ProgramState.Playing)
         {
@@ -1042,7 +1042,7 @@ public static class Patch_AutoTakePhoto
 
     [HarmonyPatch(typeof(WindowStack), nameof(WindowStack.Notify_GameStartDialogClosed))]
     [HarmonyPostfix]
-    public static void Notify_GameStartDialogClosed()
+    public static void WindowStack_Notify_GameStartDialogClosed_Postfix()
     {
         // Skips the mark system and writes directly into the component. The zoom comes from
         // settings, or 2 when settings are absent. Screenshot mode is switched on and the photo is
@@ -1061,7 +1061,7 @@ public static class Patch_AutoTakePhoto
     // 被捕捉
     [HarmonyPatch(typeof(CompHoldingPlatformTarget), nameof(CompHoldingPlatformTarget.Notify_HeldOnPlatform))]
     [HarmonyPostfix]
-    public static void Notify_HeldOnPlatform(CompHoldingPlatformTarget __instance)
+    public static void CompHoldingPlatformTarget_Notify_HeldOnPlatform_Postfix(CompHoldingPlatformTarget __instance)
     {
         // No program-state check is made. The held entity's parent thing is framed.
         TryQueueIfMissing("AutoEvent.FirstContainedAnomalyEntity",
@@ -1072,7 +1072,7 @@ public static class Patch_AutoTakePhoto
     // 棍状植物召唤
     [HarmonyPatch(typeof(CompTreeConnection), nameof(CompTreeConnection.ConnectToPawn))]
     [HarmonyPostfix]
-    public static void ConnectToPawn(CompTreeConnection __instance)
+    public static void CompTreeConnection_ConnectToPawn_Postfix(CompTreeConnection __instance)
     {
         // The two checks are independent, and a tree matching neither def queues nothing.
         if (__instance.parent.def == ThingDefOf.Plant_TreeGauranlen)
@@ -1092,7 +1092,7 @@ public static class Patch_AutoTakePhoto
     // 完成高质量的信仰角色转换仪式
     [HarmonyPatch(typeof(RitualOutcomeEffectWorker_FromQuality), "GetQuality")]
     [HarmonyPostfix]
-    public static void GetQuality(RitualOutcomeEffectWorker_FromQuality __instance, float progress, LordJob_Ritual jobRitual, float __result)
+    public static void RitualOutcomeEffectWorker_FromQuality_GetQuality_Postfix(RitualOutcomeEffectWorker_FromQuality __instance, float progress, LordJob_Ritual jobRitual, float __result)
     {
         // Reads the quality the patched method returned. Example: 0.95 passes and 0.9 does not,
         // because the comparison is strict. Only the ritual outcome def named Conversion
@@ -1108,7 +1108,7 @@ public static class Patch_AutoTakePhoto
     // 晋升伯爵
     [HarmonyPatch(typeof(Pawn_RoyaltyTracker), nameof(Pawn_RoyaltyTracker.SetTitle))]
     [HarmonyPostfix]
-    public static void SetTitle(RoyalTitleDef title, Pawn ___pawn)
+    public static void Pawn_RoyaltyTracker_SetTitle_Postfix(RoyalTitleDef title, Pawn ___pawn)
     {
         // Harmony injects the tracker's private pawn field through the ___pawn parameter. Only the
         // title def named Count queues; a removed title (null) does not.
@@ -1120,9 +1120,9 @@ public static class Patch_AutoTakePhoto
         }
     }
     // 尝试复活
-    [HarmonyPatch(typeof(RimWorld.ResurrectionUtility), "TryResurrect")]
+    [HarmonyPatch(typeof(ResurrectionUtility), "TryResurrect")]
     [HarmonyPostfix]
-    public static void ResurrectionUtility(Pawn pawn, bool __result)
+    public static void ResurrectionUtility_TryResurrect_Postfix(Pawn pawn, bool __result)
     {
         // Only a resurrection that reported success on a spawned pawn is photographed.
         if (__result && pawn.Spawned)
