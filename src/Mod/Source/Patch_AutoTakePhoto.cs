@@ -27,10 +27,10 @@ namespace Photo;
 public static class Patch_AutoTakePhoto
 {
     /// <summary>
-    /// 60000 × 60 = 3,600,000 ticks. Pawn_Kill_Postfix compares a colonist's time-as-colonist
-    /// record against this to decide whether the death counts as an old colonist's.
+    /// 3,600,000 ticks. Pawn_Kill_Postfix compares a colonist's time-as-colonist record against
+    /// this to decide whether the death counts as an old colonist's.
     /// </summary>
-    private const int OneYearTicks = 60000 * 60;
+    private const int OneYearTicks = GenDate.TicksPerYear;
 
     /// <summary>
     /// Reads the static instance on every access instead of caching it, so hooks always see the
