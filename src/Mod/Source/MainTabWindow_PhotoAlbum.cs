@@ -45,17 +45,16 @@ public class MainTabWindow_PhotoAlbum : MainTabWindow
         var comp = GameComponent_Photo.Instance;
         if (comp.Datas.Any())
         {
-            var _data = comp.Datas.Last();
-            curData = _data;
+            curData = comp.Datas.Last();
         }
     }
     public override void DoWindowContents(Rect inRect)
     {
-        float num = 250;
+        float columnWidth = 250;
         var comp = GameComponent_Photo.Instance;
         // Leaves the right-hand 265 px for the thumbnail column and 75 px at the bottom for the
         // info box and buttons.
-        var photoPosRect = new Rect(5, 0, inRect.width - num - 15, inRect.height - 65 - 10);
+        var photoPosRect = new Rect(5, 0, inRect.width - columnWidth - 15, inRect.height - 65 - 10);
         if (curData == null)
         {
             Text.Font = GameFont.Medium;
@@ -87,9 +86,9 @@ public class MainTabWindow_PhotoAlbum : MainTabWindow
                 Text.Anchor = TextAnchor.UpperLeft;
                 photoDataPos.y += photoDataPos.height;
                 Text.Font = GameFont.Tiny;
-                float height = Text.CalcHeight(curData.desc, photoDataPos.width - 16);
-                Widgets.BeginScrollView(photoDataPos, ref descPos, new Rect(0, 0, photoDataPos.width - 16, height));
-                Widgets.Label(new Rect(0, 0, photoDataPos.width - 16, height), curData.desc);
+                float descHeight = Text.CalcHeight(curData.desc, photoDataPos.width - 16);
+                Widgets.BeginScrollView(photoDataPos, ref descPos, new Rect(0, 0, photoDataPos.width - 16, descHeight));
+                Widgets.Label(new Rect(0, 0, photoDataPos.width - 16, descHeight), curData.desc);
                 Widgets.EndScrollView();
                 Text.Font = GameFont.Small;
                 if (Widgets.ButtonText(changeRect, "DeletePhoto".Translate()))
@@ -120,7 +119,7 @@ public class MainTabWindow_PhotoAlbum : MainTabWindow
             }
         }
 
-        var scrollPos = new Rect(inRect.xMax - num - 10, 5, num + 20, inRect.height - 10);
+        var scrollPos = new Rect(inRect.xMax - columnWidth - 10, 5, columnWidth + 20, inRect.height - 10);
 
         Widgets.BeginScrollView(scrollPos, ref scrollPosition, new Rect(0f, 0f, scrollPos.width - 18f, height));
         var panelRect = new Rect(5f, 5f, scrollPos.width - 20, 0);
