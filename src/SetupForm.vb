@@ -11,10 +11,10 @@ Class SetupForm
     Private Code As String
 
     Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
-        Dim str As String
+        Dim backup As String
         ' Index 0 is unused, so indices 1 to 5 match rows one to five.
         Dim dels(5) As String
-        Dim attempstr As String
+        Dim source_no As String
         Dim f1 As FileStream
         Dim p1 As StreamWriter
         Dim getdirpath As New DirectoryClass
@@ -26,8 +26,8 @@ Class SetupForm
         End If
         ' filename is taken again on each save, so it always matches the directory just returned.
         filename = getdirpath.getfilename
-        ' Reset flags are stored as 1 for checked and 2 for unchecked. Form2_Load treats any value
-        ' other than 1 as unchecked.
+        ' Reset flags are stored as 1 for checked and 2 for unchecked. SetupForm_Load treats any
+        ' value other than 1 as unchecked.
         If Del1.Checked = True Then
             dels(1) = 1
         Else
@@ -54,9 +54,9 @@ Class SetupForm
             dels(5) = 2
         End If
         If CheckBox2.Checked = True Then
-            str = 1
+            backup = 1
         Else
-            str = 2
+            backup = 2
         End If
         'If name is blank it will fail
         If Name1.Text = "" Then
@@ -89,91 +89,91 @@ Class SetupForm
         If Prefix5.Text = "" Then
             Prefix5.Text = "#"
         End If
-        attempstr = ""
+        source_no = ""
         Dim f2 As New FileClass
         If File.Exists(filename) Then
             cText = f2.ReadText()
             Code = cText(1)
-            attempstr = cText(28)
-            'If any source data has changed then zero out attempts
+            source_no = cText(28)
+            'If a row's data has changed, that row becomes the chosen source
             If cText(3) <> Source1.Text Then
-                attempstr = "10"
+                source_no = "10"
             End If
             If cText(4) <> Name1.Text Then
-                attempstr = "10"
+                source_no = "10"
             End If
             If cText(5) <> Dest1.Text Then
-                attempstr = "10"
+                source_no = "10"
             End If
             If cText(6) <> Prefix1.Text Then
-                attempstr = "10"
+                source_no = "10"
             End If
             If cText(7) <> dels(1) Then
-                attempstr = "10"
+                source_no = "10"
             End If
             If cText(8) <> Source2.Text Then
-                attempstr = "20"
+                source_no = "20"
             End If
             If cText(9) <> Name2.Text Then
-                attempstr = "20"
+                source_no = "20"
             End If
             If cText(10) <> Dest2.Text Then
-                attempstr = "20"
+                source_no = "20"
             End If
             If cText(11) <> Prefix2.Text Then
-                attempstr = "20"
+                source_no = "20"
             End If
             If cText(12) <> dels(2) Then
-                attempstr = "20"
+                source_no = "20"
             End If
             If cText(13) <> Source3.Text Then
-                attempstr = "30"
+                source_no = "30"
             End If
             If cText(14) <> Name3.Text Then
-                attempstr = "30"
+                source_no = "30"
             End If
             If cText(15) <> Dest3.Text Then
-                attempstr = "30"
+                source_no = "30"
             End If
             If cText(16) <> Prefix3.Text Then
-                attempstr = "30"
+                source_no = "30"
             End If
             If cText(17) <> dels(3) Then
-                attempstr = "30"
+                source_no = "30"
             End If
             If cText(18) <> Source4.Text Then
-                attempstr = "40"
+                source_no = "40"
             End If
             If cText(19) <> Name4.Text Then
-                attempstr = "40"
+                source_no = "40"
             End If
             If cText(20) <> Dest4.Text Then
-                attempstr = "40"
+                source_no = "40"
             End If
             If cText(21) <> Prefix4.Text Then
-                attempstr = "40"
+                source_no = "40"
             End If
             If cText(22) <> dels(4) Then
-                attempstr = "40"
+                source_no = "40"
             End If
             If cText(23) <> Source5.Text Then
-                attempstr = "50"
+                source_no = "50"
             End If
             If cText(24) <> Name5.Text Then
-                attempstr = "50"
+                source_no = "50"
             End If
             If cText(25) <> Dest5.Text Then
-                attempstr = "50"
+                source_no = "50"
             End If
             If cText(26) <> Prefix5.Text Then
-                attempstr = "50"
+                source_no = "50"
             End If
             If cText(27) <> dels(5) Then
-                attempstr = "50"
+                source_no = "50"
             End If
         End If
-        If attempstr = "" Then
-            attempstr = "10"
+        If source_no = "" Then
+            source_no = "10"
         End If
 
         If File.Exists(filename) Then
@@ -187,7 +187,7 @@ Class SetupForm
         p1 = New StreamWriter(f1)
         Try
             p1.WriteLine(Code)
-            p1.WriteLine(str)
+            p1.WriteLine(backup)
             p1.WriteLine(Source1.Text)
             p1.WriteLine(Name1.Text)
             p1.WriteLine(Dest1.Text)
@@ -213,7 +213,7 @@ Class SetupForm
             p1.WriteLine(Dest5.Text)
             p1.WriteLine(Prefix5.Text)
             p1.WriteLine(dels(5))
-            p1.WriteLine(attempstr)
+            p1.WriteLine(source_no)
             p1.Close()
         Catch ex As System.IO.IOException
             MsgBox(ex.Message)
@@ -227,7 +227,7 @@ Class SetupForm
         f.Show()
     End Sub
 
-    Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub SetupForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim startCode As String
         'Get the string at the start
         startCode = 987
@@ -297,8 +297,8 @@ Class SetupForm
             End If
             ' TextBox4 is hidden. It carries the code, so ShowFields can read it again later.
             TextBox4.Text = Code
-            Dim str As String = cText(2)
-            If str = 1 Then
+            Dim backup As String = cText(2)
+            If backup = 1 Then
                 CheckBox2.Checked = True
             Else
                 CheckBox2.Checked = False
