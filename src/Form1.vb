@@ -351,12 +351,11 @@ Public Class Form1
     End Sub 'end progress
 
     Public Sub Complete(ByVal numberf As Integer)
-        Dim process As System.Diagnostics.Process
         Num_files = numberf
         StatusBar1.Text = "Transfer Complete"
         clean_screen()
         ' Explorer opens on the dated destination folder once copying is done.
-        process = System.Diagnostics.Process.Start("Explorer.exe", """" & file1 & """")
+        System.Diagnostics.Process.Start("Explorer.exe", """" & file1 & """")
 
     End Sub 'end complete
 

@@ -27,7 +27,7 @@ Public Class Thumbnail
 
             '20507 = &H501b = PropertyTagThumbnailImage
 
-            If Array.IndexOf(Image1Thumb.PropertyIdList, Photo.Thumbnail.THUMBNAIL_DATA) > -1 Then
+            If Array.IndexOf(Image1Thumb.PropertyIdList, THUMBNAIL_DATA) > -1 Then
 
                 Dim pi As System.Drawing.Imaging.PropertyItem
                 Dim ms As System.IO.Stream
