@@ -15,7 +15,7 @@ Public Class Form1
     Dim Filename, File_name, dirname, cText(10), source_no As String
     Dim prefix, Src_dir, Dest_dir, Del_flag, code, backup, tn_flag As String
     Dim fc As New FileClass
-    Dim file1, File2 As String
+    Dim Dated_dir, Backup_dir As String
     Dim image1 As Image
     Dim TN As New Thumbnail
     Dim value As Integer
@@ -131,7 +131,7 @@ Public Class Form1
                 ' the folder name.
                 Dim date2 As String = mydate.ToString(" yyyy-MM-dd")
 
-                file1 = Dest_dir & "\" & prefix & date2
+                Dated_dir = Dest_dir & "\" & prefix & date2
                 Dim stringCollection() As String
                 Dim item As String
                 ' Count covers every file, including ones copy skips, and sets the progress
@@ -159,13 +159,13 @@ Public Class Form1
 
                         ' The dated folder is reused if it exists, so files copied again on the
                         ' same day overwrite their earlier copies.
-                        If System.IO.Directory.Exists(file1) = False Then
-                            MkDir(file1)
+                        If System.IO.Directory.Exists(Dated_dir) = False Then
+                            MkDir(Dated_dir)
                         End If
                         If backup = 1 Then
-                            File2 = ("c:\Photo Backup\" & prefix & date2)
-                            If System.IO.Directory.Exists(File2) = False Then
-                                MkDir(File2)
+                            Backup_dir = ("c:\Photo Backup\" & prefix & date2)
+                            If System.IO.Directory.Exists(Backup_dir) = False Then
+                                MkDir(Backup_dir)
                             End If
                             ' Each copied file adds one to the progress value, and the backup copy
                             ' adds another, so the maximum doubles when backup is on.
@@ -314,7 +314,7 @@ Public Class Form1
 
             ' Names ending in PGI or DAT are skipped, but they still count towards Num_files.
             If Not File_name.EndsWith("PGI") And Not File_name.EndsWith("DAT") Then
-                FileCopy(Src_dir & "\" & File_name, file1 & "\" & File_name)
+                FileCopy(Src_dir & "\" & File_name, Dated_dir & "\" & File_name)
                 value += 1
                 content = Src_dir & "\" & File_name
                 ' These endings are case-sensitive, so ".jpg" gets no thumbnail and image1 keeps
@@ -323,7 +323,7 @@ Public Class Form1
                     image1 = TN.GetThumbnail(content)
                 End If
                 If backup = 1 Then
-                    FileCopy(Src_dir & "\" & File_name, File2 & "\" & File_name)
+                    FileCopy(Src_dir & "\" & File_name, Backup_dir & "\" & File_name)
                     value += 1
                 End If
             End If
@@ -355,7 +355,7 @@ Public Class Form1
         StatusBar1.Text = "Transfer Complete"
         clean_screen()
         ' Explorer opens on the dated destination folder once copying is done.
-        System.Diagnostics.Process.Start("Explorer.exe", """" & file1 & """")
+        System.Diagnostics.Process.Start("Explorer.exe", """" & Dated_dir & """")
 
     End Sub 'end complete
 
